@@ -1,0 +1,6 @@
+Namespace Network
+Public Enum NetworkProtocolTypeEnum
+  HTTP
+  WS
+End Enum
+End Namespace

@@ -1,0 +1,125 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports App.Helpers
+Imports App.Workers.JX
+Imports App.Workers.JX.JXPackagesDecompiled
+
+Namespace Workers
+Public Class Updates
+
+  Public Shared Function CreateJXManifest(content As String) As JXPackageManifest
+    Dim ret As JXPackageManifest = Nothing
+    Try
+      ret = JSONHelper.NetDeserialize(content, GetType(JXPackageManifest), 0)
+    Catch ex As Exception
+
+    End Try
+    Return ret
+  End Function
+
+
+  Public Shared Function GetFilesFromPackage(data As Byte()) As List(Of JXPackageItem)
+    Dim ms As New MemoryStream(data)
+    Dim zip As New ZipArchive(ms)
+    Dim ret As New List(Of JXPackageItem)(zip.Entries.Count)
+    For Each ze As ZipArchiveEntry In zip.Entries
+      Dim name As String = ze.FullName
+      Dim buffer(ze.Length - 1) As Byte
+      ze.Open.Read(buffer, 0, ze.Length)
+      Dim jxp As New JXPackageItem With {.Name = name, .Data = buffer}
+      ret.Add(jxp)
+    Next
+    zip.Dispose()
+    Return ret
+  End Function
+
+
+  Public Shared Function DecompilePackage(pckManifest As String, pckData As Byte(), prodAppVersion As Version, forceFromPckVersion As Version) As JXPackagesDecompiled
+    Dim ret As JXPackagesDecompiled
+
+    Dim mf As JXPackageManifest = CreateJXManifest(pckManifest)
+    If mf Is Nothing Then
+      ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.UpdateNotAvailable)
+      Return ret
+    End If
+
+    Dim minimumVersionToUpdate As Version
+    If forceFromPckVersion IsNot Nothing Then
+      minimumVersionToUpdate = forceFromPckVersion
+    Else
+      minimumVersionToUpdate = New Version(prodAppVersion.Major, prodAppVersion.Minor, prodAppVersion.Build, prodAppVersion.Revision + 1)
+    End If
+
+    Dim allPckges As New SortedDictionary(Of Version, JXPackageManifest.JXPackageFileInfo)
+    Dim verPck As Version
+    For Each mPck As JXPackageManifest.JXPackageFileInfo In mf.Files
+      verPck = New Version(mPck.FileVersion)
+      If verPck >= minimumVersionToUpdate Then allPckges.Add(verPck, mPck)
+    Next
+
+    If allPckges.Count = 0 Then
+      ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.UpToDate)
+      Return ret
+    End If
+
+    Dim allFiles As List(Of JXPackageItem)
+    Try
+      allFiles = GetFilesFromPackage(pckData)
+    Catch ex As Exception
+      ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
+      Return ret
+    End Try
+
+    Dim jpd As New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.NeedUpdate) With {
+      .Version = mf.Version, .Packages = New List(Of JXPackagesDecompiled.JXPackageDecompiled)(allPckges.Count)}
+
+    Dim propdec As JXPackagesDecompiled.JXPackageDecompiled
+    Dim xb As Byte()
+
+    For Each kvp As KeyValuePair(Of Version, JXPackageManifest.JXPackageFileInfo) In allPckges
+      propdec = New JXPackagesDecompiled.JXPackageDecompiled
+      If kvp.Value.Manifest Is Nothing AndAlso allPckges.Count = 1 AndAlso allFiles.Count = 1 Then
+        propdec.Manifest = mf
+        propdec.Files = allFiles
+      Else
+        xb = FindContentInPackage(allFiles, kvp.Value.Manifest)
+        If xb Is Nothing OrElse xb.Length = 0 Then
+          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
+          Return ret
+        End If
+        propdec.Manifest = CreateJXManifest(System.Text.Encoding.UTF8.GetString(xb))
+
+        xb = FindContentInPackage(allFiles, kvp.Value.Name)
+        If xb Is Nothing OrElse xb.Length = 0 Then
+          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
+          Return ret
+        End If
+
+        Try
+          propdec.Files = GetFilesFromPackage(xb)
+        Catch ex As Exception
+          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
+          Return ret
+        End Try
+
+      End If
+      jpd.Packages.Add(propdec)
+    Next
+
+    ret = jpd
+    Return ret
+  End Function
+
+  Private Shared Function FindContentInPackage(packages As List(Of JXPackageItem), name As String) As Byte()
+    Dim ret As Byte() = Nothing
+    For Each itm As JXPackageItem In packages
+      If String.Equals(itm.Name, name, StringComparison.OrdinalIgnoreCase) Then
+        ret = itm.Data
+        Exit For
+      End If
+    Next
+    Return ret
+  End Function
+
+End Class
+End Namespace
