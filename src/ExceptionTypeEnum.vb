@@ -9,4 +9,6 @@ Public Enum ExceptionTypeEnum As Byte
   FatalAndStop = 16
 
   Security = 32
+
+  [Error] = 64
 End Enum

@@ -140,7 +140,7 @@ Public Class UpdateDownload
 
         m_Configs.SelectedConfig = m_Cfg.Id
         Dim cfg = m_Configs.GetSelectedConfigItem
-        cfg.GetURL(Network.NetworkProtocolTypeEnum.HTTPS, m_BaseURL, Nothing)
+        cfg.GetURL(Network.NetworkProtocolTypeEnum.HTTP, m_BaseURL, Nothing)
 
         Process(Nothing)
 
