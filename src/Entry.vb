@@ -36,6 +36,10 @@ Public Class Entry
         If CommandLineArgsHelper.GetArgListValue(lst, "appupdatefrompck", Nothing, True) Then
             AppUpdateFromPck(lst, aEx)
             Return 0
+        ElseIf CommandLineArgsHelper.GetArgListValue(lst, "updatedownload", Nothing, True) Then
+            Dim ud = New UpdateDownload
+            ud.ShowDialog()
+            Return 0
         Else
             Dim mf = New FrmMainForm
             mf.SetStartupArgs(lst)

@@ -55,12 +55,17 @@ Public Class FrmMainForm
 
     Friend Sub SetStartupArgs(args As List(Of KeyValuePair(Of String, String)))
         StartupArgs = args
+        Dim jx As String = Nothing
+        If Helpers.CommandLineArgsHelper.GetArgListValue(StartupArgs, "jx", jx, True) Then
+            InterOpParams = Workers.CommonWorker.JXInterOpParamsFromBase64(jx)
+        End If
     End Sub
 
     Private Sub FormShown(sender As Object, e As EventArgs) Handles Me.Shown
         Dim phaseStart As PhaseEnum = PhaseEnum.Ph1CheckInstallerUpdate
         Dim argValue As String = Nothing
-        If Helpers.CommandLineArgsHelper.GetArgListValue(StartupArgs, "noupdate", argValue, True) Then
+        If Helpers.CommandLineArgsHelper.GetArgListValue(StartupArgs, "noupdate", argValue, True) OrElse
+                InterOpParams.Exists(Workers.JX.JXInterOpKeyEnum.UpdInstCurr) Then
             phaseStart = PhaseEnum.Ph2GetFolder
         End If
 

@@ -5,7 +5,7 @@ Public Class Props
 
     Friend Shared Property InstallDir As String = IO.Path.Combine(IO.Path.GetPathRoot(Paths.FileExecutingExePath), "Pokladna\Klient")
 
-    Private Shared _UpdateService As String = "https://svc1.example/update/api/v1/"
+    Private Shared _UpdateService As String = My.Settings.UpdateService
     Public Shared ReadOnly Property UpdateService As String
         Get
             Return _UpdateService

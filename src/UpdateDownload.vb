@@ -46,7 +46,13 @@ Public Class UpdateDownload
         lblInfo.Text = "Spouští se aktualizace"
         lblInfo.Refresh()
 
-        Dim uf As New UpdateForm With {.File = updatePckFile}
+        Dim pckPath As String = IO.Path.Combine(Paths.DirUpdates, updatePckFile)
+        Dim manifest As New Workers.JX.JXPackageManifest(Guid.Empty, New Version(m_Header.version), 1)
+        manifest.Files.Add(New Workers.JX.JXPackageManifest.JXPackageFileInfo With {.Name = m_Header.file, .FileVersion = m_Header.version, .Size = m_Header.size})
+        Helpers.JSONHelper.NetSerializeToFile(manifest, pckPath & ".manifest")
+
+        Dim uf As New UpdateForm With {.File = updatePckFile, .Params = New ArgParams With {
+            .PckDataPath = pckPath, .PckManifestPath = pckPath & ".manifest", .ExePath = IO.Path.Combine(Paths.DirStartup, m_Header.file)}}
         If uf.ShowDialog = DialogResult.Yes Then
             CreateShortcut()
             lblInfo.Text = "Aktualizace se zdařila"

@@ -43,6 +43,15 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://svc1.example/update/api/v1/")>  _
+        Public ReadOnly Property UpdateService() As String
+            Get
+                Return CType(Me("UpdateService"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
