@@ -35,6 +35,11 @@ Public Class Entry
 
         If CommandLineArgsHelper.GetArgListValue(lst, "appupdatefrompck", Nothing, True) Then
             AppUpdateFromPck(lst, aEx)
+            ' A parse error is shown and ends the program with -1.
+            If aEx IsNot Nothing Then
+                MsgBox(aEx.GetAllMessages, MsgBoxStyle.Exclamation)
+                Return -1
+            End If
             Return 0
         ElseIf CommandLineArgsHelper.GetArgListValue(lst, "updatedownload", Nothing, True) Then
             Dim ud = New UpdateDownload
@@ -64,7 +69,8 @@ Public Class Entry
             CommandLineArgsHelper.GetArgListValue(lst, "fpathexe", params.ExePath, True)
 
             CommandLineArgsHelper.GetArgListValue(lst, "fprodid", strTmp, True)
-            ' A missing or malformed GUID throws here, so the update window is never shown.
+            ' A missing or malformed GUID throws here, so the update window is never shown and the
+            ' error goes to aEx.
             params.ProdId = Guid.Parse(strTmp)
             CommandLineArgsHelper.GetArgListValue(lst, "fprodappid", strTmp, True)
             params.ProdAppId = Guid.Parse(strTmp)

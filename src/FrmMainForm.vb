@@ -394,6 +394,10 @@ Public Class FrmMainForm
 
             Ph3SetCaption("Ověřuje se balíček aplikace Manager")
             zipFiles = Helpers.CompressHelper.UnzipFilesGet(New IO.MemoryStream(packageBytes), err)
+            If err IsNot Nothing Then
+                Ph3FinishPhase("Nepodařilo se rozbalit balíček aplikace Manager", True, True)
+                Exit Sub
+            End If
 
             Ph3SetCaption("Zastavují se spuštěné procesy")
             Ph3ExitProcesses(zipFiles)
@@ -406,7 +410,12 @@ Public Class FrmMainForm
                     Ph3FinishPhase("Nepodařilo se uložit soubory aplikace Manager", True, True)
                     Exit Sub
                 End If
-                My.Computer.FileSystem.WriteAllBytes(targetPath, zf.Data, False)
+                Try
+                    My.Computer.FileSystem.WriteAllBytes(targetPath, zf.Data, False)
+                Catch ex As Exception
+                    Ph3FinishPhase("Nepodařilo se uložit soubory aplikace Manager", True, True)
+                    Exit Sub
+                End Try
             Next
         End If
 
@@ -425,6 +434,10 @@ Public Class FrmMainForm
 
             Ph3SetCaption("Ověřuje se balíček aplikace Číšník")
             zipFiles = Helpers.CompressHelper.UnzipFilesGet(New IO.MemoryStream(packageBytes), err)
+            If err IsNot Nothing Then
+                Ph3FinishPhase("Nepodařilo se rozbalit balíček aplikace Číšník", True, True)
+                Exit Sub
+            End If
 
             Ph3SetCaption("Zastavují se spuštěné procesy")
             Ph3ExitProcesses(zipFiles)
@@ -437,7 +450,12 @@ Public Class FrmMainForm
                     Ph3FinishPhase("Nepodařilo se uložit soubory aplikace Číšník", True, True)
                     Exit Sub
                 End If
-                My.Computer.FileSystem.WriteAllBytes(targetPath, zf.Data, False)
+                Try
+                    My.Computer.FileSystem.WriteAllBytes(targetPath, zf.Data, False)
+                Catch ex As Exception
+                    Ph3FinishPhase("Nepodařilo se uložit soubory aplikace Číšník", True, True)
+                    Exit Sub
+                End Try
             Next
         End If
 
@@ -502,11 +520,16 @@ Public Class FrmMainForm
 
                 If exeProcesses.Length > 0 Then
                     For Each exeProcess In exeProcesses
-                        processWinPath = exeProcess.MainModule.FileName
+                        'proces jiné relace nebo jiné bitové verze nelze prozkoumat, přeskočí se
+                        Try
+                            processWinPath = exeProcess.MainModule.FileName
+                        Catch ex As Exception
+                            Continue For
+                        End Try
                         'je to proces, kterému je třeba uzavřít
                         If String.Equals(processExeFileFromWin32, processWinPath, StringComparison.OrdinalIgnoreCase) Then
                             exeProcess.Kill()
-                            cWaitForExit += 1
+                            cWaitForExit = 1
                             While cWaitForExit < 10
                                 Try
                                     exeProcess.WaitForExit(500)

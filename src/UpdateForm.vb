@@ -53,7 +53,9 @@ Public Class UpdateForm
       If (procs.Count = 0) Then Exit Do
       Me.lblInfo.Text = "Čeká se na zastavení " & procs.Count & " procesů"
       Me.lblInfo.Refresh()
-      Threading.Thread.Sleep(1000)
+      Await System.Threading.Tasks.Task.Delay(1000)
+      ' Closing the form while waiting cancels the update.
+      If (Not Me.Visible) Then Exit Sub
     Loop
 
     Me.lblInfo.Text = "Rozbalují se soubory"
@@ -72,7 +74,14 @@ Public Class UpdateForm
         Continue For
       End If
 
-      My.Computer.FileSystem.WriteAllBytes(fName, fileItem.Data, False)
+      ' A file that cannot be written, such as one locked by another process, is counted as an
+      ' error.
+      Try
+        My.Computer.FileSystem.WriteAllBytes(fName, fileItem.Data, False)
+      Catch exWrite As Exception
+        cntErr += 1
+        Continue For
+      End Try
       ' The first .exe written becomes the program to restart. Later .exe entries don't replace
       ' it.
       If (String.IsNullOrEmpty(exePathAfterUpdate) AndAlso fName.EndsWith(".exe", StringComparison.OrdinalIgnoreCase)) Then

@@ -53,10 +53,11 @@ Public Class CompressHelper
     Dim nsizew As Integer = CInt(BitConverter.ToUInt32(data, offset))
     Dim ms As New IO.MemoryStream(data, offset + 4, len - 4)
 
-    Dim dataNew(nsizew - 1) As Byte
+    Dim dataNew As Byte()
 
     Dim gz As New IO.Compression.GZipStream(ms, IO.Compression.CompressionMode.Decompress, True)
-    gz.Read(dataNew, 0, nsizew)
+    ' One Read may return fewer bytes than asked, so ReadBytes reads on until nsizew or the end.
+    dataNew = New IO.BinaryReader(gz).ReadBytes(nsizew)
     gz.Close()
     ms.Close()
     ms = Nothing
@@ -89,9 +90,11 @@ Public Class CompressHelper
     For Each zipEntry In zipArchive.Entries
       Try
         sourceStream = zipEntry.Open
-        ReDim buffer(zipEntry.Length - 1)
-        sourceStream.Read(buffer, 0, zipEntry.Length)
-        sourceStream.Close()
+        ' Using closes the entry stream also when reading it throws; ReadBytes reads on past
+        ' short reads until the whole entry is in.
+        Using sourceStream
+          buffer = New IO.BinaryReader(sourceStream).ReadBytes(zipEntry.Length)
+        End Using
         lst.Add(New ZipFile With {
                   .Name = zipEntry.Name,
                   .FullName = zipEntry.FullName,

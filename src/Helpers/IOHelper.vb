@@ -31,7 +31,7 @@ Public Class IOHelper
 		' keeps its current permissions.
 		If Not IO.Directory.Exists(dir) Then
 			Dim ds As New System.Security.AccessControl.DirectorySecurity
-			ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule("Everyone", System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
+			ds.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule("Everyone", System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, System.Security.AccessControl.PropagationFlags.None, System.Security.AccessControl.AccessControlType.Allow))
 			IO.Directory.CreateDirectory(dir, ds)
 		End If
 	End Sub
@@ -40,12 +40,16 @@ Public Class IOHelper
   ''' <param name="filename">Název cesta k souboru ke spuštění</param>
   Public Shared Sub ExecuteExeArgWithResult(ByVal fileName As String, ByVal arg As String, ByRef aEx As AppException)
     ' With UseShellExecute False, fileName must be an executable. The call does not wait for the
-    ' process to exit.
-    Process.Start(New ProcessStartInfo(fileName) With {
-            .UseShellExecute = False,
-            .CreateNoWindow = False,
-           .Arguments = arg
-    })
+    ' process to exit. Errors go to aEx instead of being thrown.
+    Try
+      Process.Start(New ProcessStartInfo(fileName) With {
+              .UseShellExecute = False,
+              .CreateNoWindow = False,
+             .Arguments = arg
+      })
+    Catch ex As Exception
+      aEx = New AppException("Run process failed", ex)
+    End Try
   End Sub
 
 

@@ -63,9 +63,12 @@ Public Class ProcessHelper
     Dim lst As New List(Of Process)(processes.Length)
     Dim fn As String
     For Each pr In processes
-     ' MainModule throws for processes this process cannot inspect, and that exception reaches the
-     ' caller.
-     fn = pr.MainModule.FileName
+     ' MainModule throws for processes this process cannot inspect; those are skipped.
+     Try
+       fn = pr.MainModule.FileName
+     Catch ex As Exception
+       Continue For
+     End Try
       If String.Equals(exeFilePath, fn, StringComparison.OrdinalIgnoreCase) Then
         lst.Add(pr)
 			End If

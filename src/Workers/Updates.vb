@@ -24,8 +24,10 @@ Public Class Updates
     Dim ret As New List(Of JXPackageItem)(zip.Entries.Count)
     For Each ze As ZipArchiveEntry In zip.Entries
       Dim name As String = ze.FullName
-      Dim buffer(ze.Length - 1) As Byte
-      ze.Open.Read(buffer, 0, ze.Length)
+      Dim buffer As Byte()
+      Using br As New BinaryReader(ze.Open)
+        buffer = br.ReadBytes(ze.Length)
+      End Using
       Dim jxp As New JXPackageItem With {.Name = name, .Data = buffer}
       ret.Add(jxp)
     Next
@@ -88,6 +90,10 @@ Public Class Updates
           Return ret
         End If
         propdec.Manifest = CreateJXManifest(System.Text.Encoding.UTF8.GetString(xb))
+        If propdec.Manifest Is Nothing Then
+          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
+          Return ret
+        End If
 
         xb = FindContentInPackage(allFiles, kvp.Value.Name)
         If xb Is Nothing OrElse xb.Length = 0 Then

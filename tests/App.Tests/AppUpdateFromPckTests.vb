@@ -35,12 +35,14 @@ Public Class AppUpdateFromPckTests
   <InlineData("outside", "Při aktualizaci nastalo 1 chyb")>
   <InlineData("corrupt", "Aktualizační balíček je poškozený (E1)")>
   <InlineData("missing", "Cesta k aktualizačnímu balíčku je neplatná" & vbCrLf & "Aktualizace se nezdařila")>
+  <InlineData("blocked", "Při aktualizaci nastalo 2 chyb")>
   Public Sub FaultyPackageIsReportedAndNothingIsStarted(kind As String, expected As String)
     Dim pck = MakePackage("Pokladna.Manager.exe", TestEnv.ArgsEchoExe, "../evil.txt", Encoding.UTF8.GetBytes("x"))
     Dim dir = Path.Combine(Path.GetDirectoryName(pck), "D")
     Directory.CreateDirectory(dir)
     If kind = "corrupt" Then File.WriteAllBytes(pck, Encoding.UTF8.GetBytes("not a zip"))
     If kind = "missing" Then File.Delete(pck)
+    If kind = "blocked" Then Directory.CreateDirectory(Path.Combine(dir, "Pokladna.Manager.exe"))
     Dim info As String = Nothing
 
     Assert.True(TestEnv.RunApp(
@@ -52,6 +54,18 @@ Public Class AppUpdateFromPckTests
     Assert.False(File.Exists(Path.Combine(Path.GetDirectoryName(pck), "evil.txt")))
     Assert.Equal(kind <> "missing", File.Exists(pck))
     Assert.False(File.Exists(Path.Combine(dir, "args.txt")))
+  End Sub
+
+  <Fact>
+  Public Sub MalformedProductIdIsReportedInABox()
+    Assert.True(TestEnv.RunApp(Function(f) TestEnv.IsBox(f), "/appupdatefrompck", "/fprodid=x"))
+  End Sub
+
+  <Fact>
+  Public Sub StartingAMissingExeReportsTheErrorInsteadOfThrowing()
+    Dim aEx As App.AppException = Nothing
+    App.Helpers.IOHelper.ExecuteExeArgWithResult(Path.Combine(TestEnv.NewTempDir(), "none.exe"), "", aEx)
+    Assert.NotNull(aEx)
   End Sub
 
 End Class

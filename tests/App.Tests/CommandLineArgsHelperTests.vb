@@ -27,7 +27,7 @@ Public Class CommandLineArgsHelperTests
 
   <Fact>
   Public Sub StartwaitShowsItsBoxBeforeAnyWindowOfTheProgram()
-    Assert.True(TestEnv.RunApp(Function(f) TestEnv.IsBox(f), "/startwait", "/appupdatefrompck"))
+    Assert.True(TestEnv.RunApp(Function(f) TestEnv.IsBox(f), "/startwait", "/appupdatefrompck", "/fprodid=" & Guid.Empty.ToString(), "/fprodappid=" & Guid.Empty.ToString()))
   End Sub
 
 End Class

@@ -68,13 +68,14 @@ Public Class InstallerWizardTests
     Assert.True(TestEnv.RunApp(Function(f) Wizard(f).Ph2Panel.Visible, "/jx=" & CommonWorker.JXInterOpParamsToBase64(params)))
   End Sub
 
-  <Fact>
-  Public Sub Step3InstallsBothAppsIntoTheChosenFolderWithDesktopLinks()
+  Private Sub AddBothApps()
     AddPackage("00000000-0000-0000-0000-000000000006", "1.2.0.0", "Pokladna.Manager.exe", TestEnv.ArgsEchoExe, "Manager.dll", New Byte() {1})
     AddPackage("00000000-0000-0000-0000-000000000007", "1.2.0.0", "Pokladna.Cisnik.exe", TestEnv.ArgsEchoExe, "Cisnik.dll", New Byte() {2})
-    Dim folder = Path.Combine(TestEnv.NewTempDir(), "Pokladna")
+  End Sub
 
-    Assert.True(TestEnv.RunApp(
+  ''' <summary>Takes the wizard from step 2 through step 3 with both apps and links into folder, until done holds.</summary>
+  Private Shared Function Install(folder As String, done As Func(Of App.FrmMainForm, Boolean)) As Boolean
+    Return TestEnv.RunApp(
       Function(f)
         Dim w = Wizard(f)
         If w.Ph2Panel.Visible Then
@@ -86,8 +87,16 @@ Public Class InstallerWizardTests
           w.Ph3DesktopLinkCheck.Checked = True
           w.btnNext.PerformClick()
         End If
-        Return w.Ph4Panel.Visible
-      End Function, "/noupdate"))
+        Return done(w)
+      End Function, "/noupdate")
+  End Function
+
+  <Fact>
+  Public Sub Step3InstallsBothAppsIntoTheChosenFolderWithDesktopLinks()
+    AddBothApps()
+    Dim folder = Path.Combine(TestEnv.NewTempDir(), "Pokladna")
+
+    Assert.True(Install(folder, Function(w) w.Ph4Panel.Visible))
 
     Dim desktop = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
     For Each name In {"Pokladna.Manager.exe", "Manager.dll", "Pokladna.Cisnik.exe", "Cisnik.dll", "App.exe"}
@@ -95,6 +104,25 @@ Public Class InstallerWizardTests
     Next
     Assert.Contains(Path.Combine(folder, "Pokladna.Manager.exe"), File.ReadAllText(Path.Combine(desktop, "Pokladna Manager.lnk")))
     Assert.Contains(Path.Combine(folder, "Pokladna.Cisnik.exe"), File.ReadAllText(Path.Combine(desktop, "Pokladna Číšník.lnk")))
+  End Sub
+
+  <Theory>
+  <InlineData("corrupt", "00000000-0000-0000-0000-000000000006", "Nepodařilo se rozbalit balíček aplikace Manager")>
+  <InlineData("corrupt", "00000000-0000-0000-0000-000000000007", "Nepodařilo se rozbalit balíček aplikace Číšník")>
+  <InlineData("blocked", "Manager.dll", "Nepodařilo se uložit soubory aplikace Manager")>
+  <InlineData("blocked", "Cisnik.dll", "Nepodařilo se uložit soubory aplikace Číšník")>
+  Public Sub Step3WithAFaultyPackageOrFileShowsItsErrorAndStops(kind As String, faulty As String, expected As String)
+    AddBothApps()
+    Dim folder = Path.Combine(TestEnv.NewTempDir(), "Pokladna")
+    If kind = "corrupt" Then File.WriteAllText(Path.Combine(_data, faulty, "1.2.0.0", "package.zip"), "not a zip")
+    If kind = "blocked" Then Directory.CreateDirectory(Path.Combine(folder, faulty))
+    Dim caption As String = Nothing
+
+    Assert.True(Install(folder,
+      Function(w)
+        caption = w.Ph3StateLabel.Text
+        Return caption = expected
+      End Function), caption)
   End Sub
 
 End Class

@@ -7,12 +7,12 @@ Friend Module TestEnv
 
   ''' <summary>
   ''' Points the update service setting at the stand-in and the desktop at a new folder, then runs the
-  ''' program once with a switch that shows nothing, so that it is this domain's entry assembly.
+  ''' program once with a switch that shows only its error box, so that it is this domain's entry assembly.
   ''' </summary>
   Sub New()
     App.My.MySettings.Default("UpdateService") = "http://127.0.0.1:" & StandInPort & "/update/api/v1/"
     Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", NewTempDir())
-    RunApp(Nothing, "/appupdatefrompck")
+    RunApp(AddressOf IsBox, "/appupdatefrompck")
   End Sub
 
   Friend ReadOnly Property OutputDir As String = Path.GetDirectoryName(GetType(TestEnv).Assembly.Location)

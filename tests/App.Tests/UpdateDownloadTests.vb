@@ -57,4 +57,14 @@ Public Class UpdateDownloadTests
     Assert.Same(enabled, cfg.GetSelectedConfigItem())
   End Sub
 
+  <Fact>
+  Public Sub IsTheSameAndCopyTakeTheResponsesDataMemberFields()
+    Dim a As New Contracts.JXGUpdates.JXUpdatesFindResponse With {.file = "a.zip", .version = "1.0.0.3"}
+    Dim b = DirectCast(a.CopyDataMembersToNewJX(), Contracts.JXGUpdates.JXUpdatesFindResponse)
+
+    Assert.True(a.IsTheSame(b, Nothing))
+    b.file = "b.zip"
+    Assert.False(a.IsTheSame(b, Nothing))
+  End Sub
+
 End Class

@@ -101,9 +101,8 @@ Public Class DataContractBase
 	''' <summary>Kopíruje všechny DataMember data do nové instance</summary>
 	''' <returns>Vrací novou instanci stejného typu</returns>
 	Public Function CopyDataMembersToNewJX() As DataContractBase
-        ' Only writable properties marked DataMember are copied. Fields marked DataMember are not
-        ' returned by GetProperties, so they are skipped. The values are shared with the new
-        ' instance, not cloned.
+        ' Writable properties and fields marked DataMember are copied. The values are shared with
+        ' the new instance, not cloned.
         Dim jxt As Type = Me.GetType
         Dim aEx As AppException = Nothing
         ' The type needs a public parameterless constructor.
@@ -114,6 +113,10 @@ Public Class DataContractBase
 
             Dim value As Object = pix.GetValue(Me)
             pix.SetValue(jxRet, value)
+        Next
+        For Each fix As Reflection.FieldInfo In jxt.GetFields
+            If fix.GetCustomAttributes(GetType(DataMemberAttribute), False).Length < 1 Then Continue For
+            fix.SetValue(jxRet, fix.GetValue(Me))
         Next
 
         Return jxRet
@@ -151,6 +154,11 @@ Public Class DataContractBase
                 piDiff = pix
                 Return False
             End If
+        Next
+        ' DataMember fields are compared too; a difference there leaves piDiff unchanged.
+        For Each fix As Reflection.FieldInfo In xt.GetFields
+            If fix.GetCustomAttributes(GetType(DataMemberAttribute), False).Length < 1 Then Continue For
+            If Not Object.Equals(fix.GetValue(jx1), fix.GetValue(jx2)) Then Return False
         Next
 
         Return True
