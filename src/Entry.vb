@@ -5,9 +5,6 @@ Public Class Entry
 
     <STAThread>
     Public Shared Function Main(ByVal args As String()) As Integer
-        Dim tmpPath As String = String.Empty
-        Dim rlsPath As String = String.Empty
-
         Dim aEx As AppException = Nothing
         Dim lst As List(Of KeyValuePair(Of String, String)) = CommandLineArgsHelper.NormalizeArgsToList(args, Nothing)
 

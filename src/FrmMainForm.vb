@@ -178,7 +178,7 @@ Public Class FrmMainForm
         Dim packageInstBytes As Byte()
         Dim zipFiles As List(Of Helpers.CompressHelper.ZipFile)
         Dim installerFolder As String
-        Dim installerExePath As Helpers.CompressHelper.ZipFile = Nothing
+        Dim installerExeFile As Helpers.CompressHelper.ZipFile = Nothing
 
         Ph1FinishPhase("Hledá se aktualizace instalační služby...", False, False)
         Ph1Progress.Style = ProgressBarStyle.Marquee
@@ -235,15 +235,15 @@ Public Class FrmMainForm
                         Exit Sub
                     End If
 
-                    If installerExePath Is Nothing AndAlso
+                    If installerExeFile Is Nothing AndAlso
                             zf.Name.EndsWith(".exe", StringComparison.OrdinalIgnoreCase) Then
-                        installerExePath = zf
+                        installerExeFile = zf
                     End If
 
                     My.Computer.FileSystem.WriteAllBytes(targetPath, zf.Data, False)
                 Next
 
-                If installerExePath Is Nothing Then
+                If installerExeFile Is Nothing Then
                     Ph1FinishPhase("Nepodařilo se najít spustitelný soubor instalační služby", True, True)
                     Exit Sub
                 End If
@@ -255,12 +255,11 @@ Public Class FrmMainForm
 
             'Spustím instalační službu a tato aplikace se ukončí
             InterOpParams.ItemAdd(Workers.JX.JXInterOpKeyEnum.UpdInstCurr)
-            Dim jXInterOpParlineArg As String = "/jx=" & Workers.CommonWorker.JXInterOpParamsToBase64(InterOpParams)
+            Dim jxInterOpArg As String = "/jx=" & Workers.CommonWorker.JXInterOpParamsToBase64(InterOpParams)
 
             Ph1FinishPhase("Spouští se instalační služba...", False, False)
 
-            Helpers.ProcessHelper.ExecuteExeArg(IO.Path.Combine(installerFolder, installerExePath.Name), jXInterOpParlineArg, err)
-            Dim singleIntanceMutex = New System.Threading.Mutex
+            Helpers.ProcessHelper.ExecuteExeArg(IO.Path.Combine(installerFolder, installerExeFile.Name), jxInterOpArg, err)
             If err IsNot Nothing Then
                 Ph1FinishPhase("Nepodařilo se spustit aktualizovanou instalační službu", True, True)
 
@@ -509,25 +508,25 @@ Public Class FrmMainForm
 
         If exeZipFiles.Count > 0 Then
             Dim exeProcesses As Process()
-            Dim processWinPath As String
-            Dim processExeFileFromWin32 As String
+            Dim processExePath As String
+            Dim installedExePath As String
             Dim cWaitForExit As Integer
 
             For Each zf In exeZipFiles
                 Dim fileName As String = IO.Path.GetFileNameWithoutExtension(zf.Name)
-                processExeFileFromWin32 = IO.Path.GetFullPath(IO.Path.Combine(JXInstallConfig.InstallPath, zf.FullName))
+                installedExePath = IO.Path.GetFullPath(IO.Path.Combine(JXInstallConfig.InstallPath, zf.FullName))
                 exeProcesses = Process.GetProcessesByName(fileName)
 
                 If exeProcesses.Length > 0 Then
                     For Each exeProcess In exeProcesses
                         'proces jiné relace nebo jiné bitové verze nelze prozkoumat, přeskočí se
                         Try
-                            processWinPath = exeProcess.MainModule.FileName
+                            processExePath = exeProcess.MainModule.FileName
                         Catch ex As Exception
                             Continue For
                         End Try
                         'je to proces, kterému je třeba uzavřít
-                        If String.Equals(processExeFileFromWin32, processWinPath, StringComparison.OrdinalIgnoreCase) Then
+                        If String.Equals(installedExePath, processExePath, StringComparison.OrdinalIgnoreCase) Then
                             exeProcess.Kill()
                             cWaitForExit = 1
                             While cWaitForExit < 10
