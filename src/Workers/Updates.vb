@@ -37,12 +37,9 @@ Public Class Updates
 
 
   Public Shared Function DecompilePackage(pckManifest As String, pckData As Byte(), prodAppVersion As Version, forceFromPckVersion As Version) As JXPackagesDecompiled
-    Dim ret As JXPackagesDecompiled
-
     Dim mf As JXPackageManifest = CreateJXManifest(pckManifest)
     If mf Is Nothing Then
-      ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.UpdateNotAvailable)
-      Return ret
+      Return New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.UpdateNotAvailable)
     End If
 
     Dim minimumVersionToUpdate As Version
@@ -52,68 +49,61 @@ Public Class Updates
       minimumVersionToUpdate = New Version(prodAppVersion.Major, prodAppVersion.Minor, prodAppVersion.Build, prodAppVersion.Revision + 1)
     End If
 
-    Dim allPckges As New SortedDictionary(Of Version, JXPackageManifest.JXPackageFileInfo)
+    Dim allPackages As New SortedDictionary(Of Version, JXPackageManifest.JXPackageFileInfo)
     Dim verPck As Version
     For Each mPck As JXPackageManifest.JXPackageFileInfo In mf.Files
       verPck = New Version(mPck.FileVersion)
-      If verPck >= minimumVersionToUpdate Then allPckges.Add(verPck, mPck)
+      If verPck >= minimumVersionToUpdate Then allPackages.Add(verPck, mPck)
     Next
 
-    If allPckges.Count = 0 Then
-      ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.UpToDate)
-      Return ret
+    If allPackages.Count = 0 Then
+      Return New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.UpToDate)
     End If
 
     Dim allFiles As List(Of JXPackageItem)
     Try
       allFiles = GetFilesFromPackage(pckData)
     Catch ex As Exception
-      ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
-      Return ret
+      Return New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
     End Try
 
     Dim jpd As New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.NeedUpdate) With {
-      .Version = mf.Version, .Packages = New List(Of JXPackagesDecompiled.JXPackageDecompiled)(allPckges.Count)}
+      .Version = mf.Version, .Packages = New List(Of JXPackagesDecompiled.JXPackageDecompiled)(allPackages.Count)}
 
-    Dim propdec As JXPackagesDecompiled.JXPackageDecompiled
-    Dim xb As Byte()
+    Dim pckDecompiled As JXPackagesDecompiled.JXPackageDecompiled
+    Dim content As Byte()
 
-    For Each kvp As KeyValuePair(Of Version, JXPackageManifest.JXPackageFileInfo) In allPckges
-      propdec = New JXPackagesDecompiled.JXPackageDecompiled
-      If kvp.Value.Manifest Is Nothing AndAlso allPckges.Count = 1 AndAlso allFiles.Count = 1 Then
-        propdec.Manifest = mf
-        propdec.Files = allFiles
+    For Each kvp As KeyValuePair(Of Version, JXPackageManifest.JXPackageFileInfo) In allPackages
+      pckDecompiled = New JXPackagesDecompiled.JXPackageDecompiled
+      If kvp.Value.Manifest Is Nothing AndAlso allPackages.Count = 1 AndAlso allFiles.Count = 1 Then
+        pckDecompiled.Manifest = mf
+        pckDecompiled.Files = allFiles
       Else
-        xb = FindContentInPackage(allFiles, kvp.Value.Manifest)
-        If xb Is Nothing OrElse xb.Length = 0 Then
-          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
-          Return ret
+        content = FindContentInPackage(allFiles, kvp.Value.Manifest)
+        If content Is Nothing OrElse content.Length = 0 Then
+          Return New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
         End If
-        propdec.Manifest = CreateJXManifest(System.Text.Encoding.UTF8.GetString(xb))
-        If propdec.Manifest Is Nothing Then
-          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
-          Return ret
+        pckDecompiled.Manifest = CreateJXManifest(System.Text.Encoding.UTF8.GetString(content))
+        If pckDecompiled.Manifest Is Nothing Then
+          Return New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
         End If
 
-        xb = FindContentInPackage(allFiles, kvp.Value.Name)
-        If xb Is Nothing OrElse xb.Length = 0 Then
-          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
-          Return ret
+        content = FindContentInPackage(allFiles, kvp.Value.Name)
+        If content Is Nothing OrElse content.Length = 0 Then
+          Return New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
         End If
 
         Try
-          propdec.Files = GetFilesFromPackage(xb)
+          pckDecompiled.Files = GetFilesFromPackage(content)
         Catch ex As Exception
-          ret = New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
-          Return ret
+          Return New JXPackagesDecompiled(JXPackagesDecompiledStateEnum.PackageCorrupted)
         End Try
 
       End If
-      jpd.Packages.Add(propdec)
+      jpd.Packages.Add(pckDecompiled)
     Next
 
-    ret = jpd
-    Return ret
+    Return jpd
   End Function
 
   Private Shared Function FindContentInPackage(packages As List(Of JXPackageItem), name As String) As Byte()
