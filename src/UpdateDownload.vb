@@ -8,7 +8,7 @@ Public Class UpdateDownload
         InitializeComponent()
     End Sub
 
-    Private Sub Process2()
+    Private Sub ApplyDownloadedUpdate()
         Dim ret As AppException
         Dim updatePckFile As String = Nothing
 
@@ -111,7 +111,7 @@ Public Class UpdateDownload
             Return
         End If
         m_Data = e.Result
-        Process2()
+        ApplyDownloadedUpdate()
     End Sub
 
     Private m_Header As JXGUpdates.JXUpdatesFindResponse

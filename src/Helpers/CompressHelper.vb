@@ -50,14 +50,14 @@ Public Class CompressHelper
   ''' <param name="len">Délka komprimovaných dat od offset</param>
   Public Shared Function Decompress(data As Byte(), offset As Integer, len As Integer) As Byte()
     ' len is the total from offset including the 4-byte header, matching newLen from Compress.
-    Dim nsizew As Integer = CInt(BitConverter.ToUInt32(data, offset))
+    Dim sizeUncompressed As Integer = CInt(BitConverter.ToUInt32(data, offset))
     Dim ms As New IO.MemoryStream(data, offset + 4, len - 4)
 
     Dim dataNew As Byte()
 
     Dim gz As New IO.Compression.GZipStream(ms, IO.Compression.CompressionMode.Decompress, True)
-    ' One Read may return fewer bytes than asked, so ReadBytes reads on until nsizew or the end.
-    dataNew = New IO.BinaryReader(gz).ReadBytes(nsizew)
+    ' One Read may return fewer bytes than asked, so ReadBytes reads on until the full size or the end.
+    dataNew = New IO.BinaryReader(gz).ReadBytes(sizeUncompressed)
     gz.Close()
     ms.Close()
     ms = Nothing

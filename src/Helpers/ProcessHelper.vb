@@ -6,7 +6,7 @@ Public Class ProcessHelper
   ''' This single shared list is returned for every "none found" result, so callers must not add to
   ''' it.
   ''' </summary>
-  Private Shared ProcessesEmpty As Object = New List(Of Process)(0)
+  Private Shared ProcessesEmpty As New List(Of Process)(0)
 
   ''' <summary>Spustí proces</summary>
   ''' <param name="filename">Název cesta k souboru ke spuštění</param>

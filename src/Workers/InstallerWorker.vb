@@ -66,15 +66,15 @@ Namespace Workers.JX
         ''' </summary>
         Friend Default ReadOnly Property GetVal(key As JXInterOpKeyEnum) As Object
             Get
-                Dim pin = Me.ItemGet(key.ToString)
-                Return If(pin Is Nothing, Nothing, pin.V)
+                Dim param = Me.ItemGet(key.ToString)
+                Return If(param Is Nothing, Nothing, param.V)
             End Get
         End Property
 
         Friend Default ReadOnly Property GetVal(key As String) As Object
             Get
-                Dim pin = Me.ItemGet(key)
-                Return If(pin Is Nothing, Nothing, pin.V)
+                Dim param = Me.ItemGet(key)
+                Return If(param Is Nothing, Nothing, param.V)
             End Get
         End Property
 
@@ -114,11 +114,11 @@ Namespace Workers.JX
         ''' position stay unchanged.
         ''' </summary>
         Friend Sub ItemAdd(key As String, val As Object)
-            Dim ex = Me.ItemGet(key)
-            If (ex Is Nothing) Then
+            Dim existing = Me.ItemGet(key)
+            If (existing Is Nothing) Then
                 Me.Items.Add(New JXInterOpParam With {.K = key, .V = val})
             Else
-                ex.V = val
+                existing.V = val
             End If
         End Sub
 
@@ -130,9 +130,9 @@ Namespace Workers.JX
         ''' Removing a key that is absent does nothing.
         ''' </summary>
         Friend Sub ItemRemove(key As String)
-            Dim ex = Me.ItemGet(key)
-            If (ex IsNot Nothing) Then
-                Me.Items.Remove(ex)
+            Dim existing = Me.ItemGet(key)
+            If (existing IsNot Nothing) Then
+                Me.Items.Remove(existing)
             End If
         End Sub
         <Runtime.Serialization.DataMember()>

@@ -111,8 +111,7 @@ Public Class DataContractBase
             If pix.GetCustomAttributes(GetType(DataMemberAttribute), False).Length < 1 Then Continue For
             If Not pix.CanWrite Then Continue For
 
-            Dim value As Object = pix.GetValue(Me)
-            pix.SetValue(jxRet, value)
+            pix.SetValue(jxRet, pix.GetValue(Me))
         Next
         For Each fix As Reflection.FieldInfo In jxt.GetFields
             If fix.GetCustomAttributes(GetType(DataMemberAttribute), False).Length < 1 Then Continue For
